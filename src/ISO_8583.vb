@@ -1496,7 +1496,8 @@ Public Class ISO_8583
                         Continue For
                     End If
                     ' Fixed fields are padded to Len: N with TeeAlkuNolla, the alphanumeric
-                    ' formats with TeeLoppuSpace, and B and Z with "0" through TeeLoppuMerkki.
+                    ' formats with TeeLoppuSpace, and B and Z with "0" through TeeLoppuMerkki. B is
+                    ' filled to two hex characters per byte, the 2 * Len characters MessagePut reads.
                     iLen = Bit.Len
                     Select Case Bit.Format
                         Case BitFormat.N
@@ -1508,7 +1509,7 @@ Public Class ISO_8583
                         Case BitFormat.ANP
                             objArr.Append(GeneralConvert.TeeLoppuSpace(Bit.Data, iLen))
                         Case BitFormat.B
-                            objArr.Append(GeneralConvert.TeeLoppuMerkki(Bit.Data, "0", iLen))
+                            objArr.Append(GeneralConvert.TeeLoppuMerkki(Bit.Data, "0", iLen * 2))
                         Case BitFormat.Z
                             objArr.Append(GeneralConvert.TeeLoppuMerkki(Bit.Data, "0", iLen))
                     End Select
