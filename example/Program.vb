@@ -1,13 +1,15 @@
 ' Example: parses one message, prints its labelled dump and the message built back from it.
 Module Program
 
+    Private Const sUsage As String = "usage: example text|binary|raw <message: characters for text, hex for binary and raw>"
+
     ''' <summary>
     ''' Arguments: a layout (text, binary or raw) and a message (characters for text, hex otherwise).
     ''' </summary>
     Function Main(ByVal sArgs() As String) As Integer
         Dim sLayouts() As String = {"text", "binary", "raw"}
         If sArgs.Length <> 2 OrElse System.Array.IndexOf(sLayouts, sArgs(0)) < 0 Then
-            Console.WriteLine("usage: example text|binary|raw <message: characters for text, hex for binary and raw>")
+            Console.WriteLine(sUsage)
             Return 1
         End If
         Dim objMsg As New ISO_8583()
@@ -21,7 +23,7 @@ Module Program
                 sMessage = System.Text.Encoding.Latin1.GetBytes(sArgs(1))
             End If
         Catch
-            Console.WriteLine("usage: example text|binary|raw <message: characters for text, hex for binary and raw>")
+            Console.WriteLine(sUsage)
             Return 1
         End Try
         If Not objMsg.MessagePut(sMessage) Then

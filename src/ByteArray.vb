@@ -44,7 +44,7 @@ Public Class ByteArray
         End Get
     End Property
     Public Function ArrayGet() As Byte()
-        Return objBytes.ToArray()
+        Return Me.Array
     End Function
     Public ReadOnly Property Len() As Integer
         Get
