@@ -69,15 +69,21 @@ Public Class ByteArray
         Return objBytes.GetRange(iPos, iLen).ToArray()
     End Function
     ''' <summary>
+    ''' ValueBytes that, with bMove, also moves iPos past the bytes read; throws when fewer remain.
+    ''' </summary>
+    Private Function ValueMove(ByRef iPos As Integer, ByVal iLen As Integer, ByVal bMove As Boolean) As Byte()
+        Dim sData() As Byte = ValueBytes(iPos, iLen)
+        If bMove Then
+            iPos += iLen
+        End If
+        Return sData
+    End Function
+    ''' <summary>
     ''' iLen bytes from iPos as upper-case hex; "" when fewer remain. With bMove, iPos moves past them.
     ''' </summary>
     Public Function ValueHex(ByRef iPos As Integer, ByVal iLen As Integer, Optional ByVal bMove As Boolean = False) As String
         Try
-            Dim sValue As String = GeneralConvert.Bytes2Hex(ValueBytes(iPos, iLen))
-            If bMove Then
-                iPos += iLen
-            End If
-            Return sValue
+            Return GeneralConvert.Bytes2Hex(ValueMove(iPos, iLen, bMove))
         Catch
             Return ""
         End Try
@@ -88,11 +94,7 @@ Public Class ByteArray
     ''' </summary>
     Public Function ValueString(ByRef iPos As Integer, ByVal iLen As Integer, Optional ByVal bMove As Boolean = False) As String
         Try
-            Dim sValue As String = GeneralConvert.Bytes2String(ValueBytes(iPos, iLen))
-            If bMove Then
-                iPos += iLen
-            End If
-            Return sValue
+            Return GeneralConvert.Bytes2String(ValueMove(iPos, iLen, bMove))
         Catch
             Return ""
         End Try
