@@ -1087,9 +1087,11 @@ Public Class ISO_8583
             Do While iPos < sData.Length
                 Dim iCount As Integer = 1
                 bNext = objMsg.ValueByte(iPos, False)
-                ' Counts how many following bytes equal the current one. When Compress is False
-                ' the count stays 1, so every byte is written singly.
-                Do While Compress AndAlso iPos + iCount < sData.Length AndAlso objMsg.ValueByte(iPos + iCount, False) = bNext
+                ' Counts how many following bytes equal the current one, up to 94, so that the
+                ' count character stays a printable 7-bit one that PuraKoodaus reads back; the
+                ' rest of a longer run starts a new run. When Compress is False the count stays
+                ' 1, so every byte is written singly.
+                Do While Compress AndAlso iCount < 94 AndAlso iPos + iCount < sData.Length AndAlso objMsg.ValueByte(iPos + iCount, False) = bNext
                     iCount += 1
                 Loop
                 ' Only runs of 3 or more are packed, since a run costs at least three characters.
@@ -1097,8 +1099,7 @@ Public Class ISO_8583
                 ' run of 1.
                 If iCount > 2 Then
                     objArr.Append("~")
-                    ' The count is stored as count + 32 in one byte, so CByte only accepts runs up
-                    ' to 223; a longer run throws, and the whole encode returns Nothing.
+                    ' The count is stored as count + 32 in one byte.
                     objArr.Append(CByte(iCount + 32))
                     iPos += iCount
                 Else
@@ -1181,7 +1182,10 @@ Public Class ISO_8583
             Dim objHeader As New ByteArray
             ' The length counts data + 2, covering the "1" marker and the checksum, which matches
             ' what PuraFrame indexes. Two characters cover up to 95 * 95 - 1 units; beyond that,
-            ' CByte throws and the result is Nothing.
+            ' the result is Nothing.
+            If sData.Length + 2 > 95 * 95 - 1 Then
+                Return Nothing
+            End If
             objHeader.Append(CByte((sData.Length + 2) \ 95 + 32))
             objHeader.Append(CByte((sData.Length + 2) Mod 95 + 32))
             objHeader.Append("1")
@@ -1451,10 +1455,14 @@ Public Class ISO_8583
                 Next Bit
                 ' Without Syntax1 the packed bytes are escape-encoded (and run-length packed if
                 ' Compress is set) and then framed. The reverse order of MessagePut is required.
+                ' A frame too long for its two length characters is Nothing and fails.
                 If Syntax1 Then
                     sMessage = objArr.ArrayGet
                 Else
                     sMessage = TeeFrame(TeeKoodaus(objArr.ArrayGet))
+                    If sMessage Is Nothing Then
+                        Return False
+                    End If
                 End If
             Else
                 ' The text header mirrors MessagePut: four digits, then the mask as hex text.
