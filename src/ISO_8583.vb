@@ -78,12 +78,12 @@ Public Class ISO_8583
             Name = sName
             TLVBER = False
         End Sub
-        Public Sub New(ByVal iMessageNumber As Integer, ByVal iActionCode As Integer, ByVal iBit As Integer, ByVal sName As String, ByVal bTLVBEL As Boolean)
+        Public Sub New(ByVal iMessageNumber As Integer, ByVal iActionCode As Integer, ByVal iBit As Integer, ByVal sName As String, ByVal bTLVBER As Boolean)
             MessageNumber = iMessageNumber
             ActionCode = iActionCode
             Bit = iBit
             Name = sName
-            TLVBER = bTLVBEL
+            TLVBER = bTLVBER
         End Sub
     End Structure
     ''' <summary>
@@ -993,8 +993,8 @@ Public Class ISO_8583
                               ByVal iLen As Integer) _
                               As String
         Dim iCrc As Integer = lBaseCRC
-        For iLasna As Integer = 0 To iLen - 1
-            iCrc += sData(iLasna)
+        For iPos As Integer = 0 To iLen - 1
+            iCrc += sData(iPos)
         Next
         ' Any bits above bit 7 of the sum are discarded by the mask, not folded.
         iCrc += (iCrc And &HC0) \ &H40
@@ -1144,23 +1144,23 @@ Public Class ISO_8583
             End If
             Dim sLen As String
             Dim bChek As Byte
-            Dim lCScram As Long
+            Dim lBaseCRC As Long
             Dim lCLen As Long
             ' The two length characters encode a base-95 count of the "1" marker, the payload and
             ' the checksum. Their raw codes are also summed into the checksum seed, because
             ' TeeFrame includes them in its checksum.
             sLen = Chr(LeikkaaTavu(sData))
-            lCScram = Asc(sLen)
+            lBaseCRC = Asc(sLen)
             ' Example: a 200-byte payload is sent as Chr(34) and Chr(44). FromChar gives 2 * 95 +
             ' 12 = 202, that is, 1 marker + 200 payload + 1 checksum.
             lCLen = FromChar(sLen) * 95
             sLen = Chr(LeikkaaTavu(sData))
-            lCScram += Asc(sLen)
+            lBaseCRC += Asc(sLen)
             lCLen += FromChar(sLen)
             ' Index lCLen - 1 is the checksum character. It is compared with the checksum over the
             ' marker and payload, seeded with the length characters, which reproduces TeeFrame's
             ' checksum over the whole header.
-            If Chr(sData(lCLen - 1)) <> LaskeCRC(sData, lCScram, lCLen - 1) Then
+            If Chr(sData(lCLen - 1)) <> LaskeCRC(sData, lBaseCRC, lCLen - 1) Then
                 Return Nothing
             End If
             ' Keeps the marker and payload, dropping the checksum and the trailing CR together
@@ -1636,8 +1636,8 @@ Public Class ISO_8583
             ' Bit 1 must stay set while any bit from 65 to 128 is set, because it alone tells the
             ' parser to read 16 mask bytes.
             If iBit > 64 AndAlso BitExist(1) Then
-                For [iN] As Integer = 65 To 128
-                    If BitExist([iN]) Then
+                For iHighBit As Integer = 65 To 128
+                    If BitExist(iHighBit) Then
                         Return bRet
                     End If
                 Next
@@ -1713,7 +1713,7 @@ Public Class ISO_8583
     Public Function DebugMessage() As String
         Try
             Dim objSW As New StringWriter
-            Dim strTemp As String
+            Dim sLabel As String
             Dim iAction As Integer
             Dim Bit As GenericBit
             Dim BERTLV As BER_TLV
@@ -1730,11 +1730,11 @@ Public Class ISO_8583
             ' Walks arrBits in ascending order, so the dump lists fields in wire order. Field
             ' numbers are right-aligned to 3 characters, and labels are padded to 40.
             For Each Bit In arrBits
-                strTemp = FindDebugInfo(Me.MessageNumber, iAction, Bit.Bit)
+                sLabel = FindDebugInfo(Me.MessageNumber, iAction, Bit.Bit)
                 If BitExist(Bit.Bit) Then
                     objSW.WriteLine(GeneralConvert.TeeEtuMerkki(Bit.Bit, " ", 3) & _
                         "=" & _
-                        GeneralConvert.TeeLoppuSpace(strTemp, 40) & _
+                        GeneralConvert.TeeLoppuSpace(sLabel, 40) & _
                         Bit.Data)
                     ' Flagged fields hold hex text in Data, so Hex2Bytes turns them back into
                     ' bytes for BER_TLV to dump.
@@ -1743,10 +1743,10 @@ Public Class ISO_8583
                         BERTLV.MessagePut(GeneralConvert.Hex2Bytes(Bit.Data))
                         objSW.WriteLine(BERTLV.DebugMessage())
                     End If
-                ElseIf Not strTemp = "" Then
+                ElseIf Not sLabel = "" Then
                     objSW.WriteLine(GeneralConvert.TeeEtuMerkki(Bit.Bit, " ", 3) & _
                         "=" & _
-                        GeneralConvert.TeeLoppuSpace(strTemp, 40) & _
+                        GeneralConvert.TeeLoppuSpace(sLabel, 40) & _
                         "<missing>")
                 End If
             Next Bit
