@@ -90,7 +90,7 @@ Public Class BER_TLV
     Private Sub TulostaTLV(ByVal objSW As System.IO.StringWriter, ByVal objList As System.Collections.Generic.List(Of GenericTLV), ByVal iLevel As Integer)
         For Each objTLV As GenericTLV In objList
             Dim sLine As String = New String(" "c, iLevel * 4) & _
-                GeneralConvert.Bytes2Hex(objTLV.Tag) & " (" & CStr(objTLV.Value.Length) & ")"
+                GeneralConvert.Bytes2Hex(objTLV.Tag) & " (" & objTLV.Value.Length & ")"
             If (objTLV.Tag(0) And &H20) = &H20 Then
                 objSW.WriteLine(sLine)
                 TulostaTLV(objSW, objTLV.Children, iLevel + 1)

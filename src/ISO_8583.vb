@@ -1143,7 +1143,6 @@ Public Class ISO_8583
                 Return Nothing
             End If
             Dim sLen As String
-            Dim bChek As Byte
             Dim lBaseCRC As Long
             Dim lCLen As Long
             ' The two length characters encode a base-95 count of the "1" marker, the payload and
@@ -1167,7 +1166,7 @@ Public Class ISO_8583
             ' with anything after them.
             ReDim Preserve sData(lCLen - 2)
             ' Removes the leading "1" marker; its value is not checked.
-            bChek = LeikkaaTavu(sData)
+            LeikkaaTavu(sData)
             Return sData
         Catch
             Return Nothing
@@ -1723,7 +1722,7 @@ Public Class ISO_8583
             objSW.WriteLine(FindDebugInfo(Me.MessageNumber, iAction, 0))
             objSW.WriteLine("  0=" & _
                 GeneralConvert.TeeLoppuSpace("Sanomanumero", 40) & _
-                CStr(Me.MessageNumber))
+                Me.MessageNumber)
             objSW.WriteLine("  1=" & _
                 GeneralConvert.TeeLoppuSpace("BitMask", 40) & _
                 GeneralConvert.Bytes2BitString(Me.BitMask, " "))
