@@ -1,5 +1,5 @@
-' Tests of the jobs in ../shared/jobs.md through the public surface of ISO_8583, then of the rules
-' those jobs rest on. Binary frames are spelled out as characters: Chr(1), the frame, then vbCr.
+' Tests of each use of ISO_8583 through its public surface, then of the rules those uses rest
+' on. Binary frames are spelled out as characters: Chr(1), the frame, then vbCr.
 Public Class ISO_8583Tests
 
     ' 1804/831 with field 11 "000123", field 24 "831" and field 47 holding E1 08 9F1A 02 0246 5A 01 11.
@@ -31,7 +31,6 @@ Public Class ISO_8583Tests
         Assert.False(objMsg.BitExist(12))
     End Sub
 
-    ' Job 1
     <Fact>
     Public Sub ParsesTextLayout()
         Dim objMsg As New ISO_8583()
@@ -43,7 +42,6 @@ Public Class ISO_8583Tests
         Assert.True(objMsg.BitExist(47))
     End Sub
 
-    ' Job 2
     <Fact>
     Public Sub BuildsTextLayoutWithPadding()
         Dim objMsg As New ISO_8583()
@@ -59,7 +57,6 @@ Public Class ISO_8583Tests
         Assert.Equal("AB00000000000000", Read(New ISO_8583(Bytes(sMessage)), 52))
     End Sub
 
-    ' Job 3
     <Fact>
     Public Sub ParsesFramedBinary()
         Dim objMsg As New ISO_8583()
@@ -68,7 +65,6 @@ Public Class ISO_8583Tests
         AssertSample(objMsg)
     End Sub
 
-    ' Job 4
     <Fact>
     Public Sub BuildsFramedBinaryAndParsesItBack()
         Dim objMsg As New ISO_8583(Bytes(sText))
@@ -80,7 +76,6 @@ Public Class ISO_8583Tests
         Assert.Equal(sText, Built(objBack))
     End Sub
 
-    ' Job 5
     <Fact>
     Public Sub ParsesAndBuildsRawBinary()
         Dim objMsg As New ISO_8583()
@@ -93,7 +88,6 @@ Public Class ISO_8583Tests
         Assert.Equal(sRawHex, GeneralConvert.Bytes2Hex(sData))
     End Sub
 
-    ' Job 6
     <Fact>
     Public Sub ConstructorsParseAtOnce()
         AssertSample(New ISO_8583(Bytes(sText)))
@@ -101,7 +95,6 @@ Public Class ISO_8583Tests
         AssertSample(New ISO_8583(GeneralConvert.Hex2Bytes(sRawHex), True, True))
     End Sub
 
-    ' Job 7
     <Fact>
     Public Sub EditsFieldsAndBitmask()
         Dim objMsg As New ISO_8583(Bytes(sText))
@@ -122,7 +115,6 @@ Public Class ISO_8583Tests
         Assert.Equal("18040020010000420000000077831SHOP           010E1089F1A0202465A0111", Built(objMsg))
     End Sub
 
-    ' Job 8
     <Fact>
     Public Sub MessageNumberShapesField39AndBabsFields()
         Dim objMsg As New ISO_8583()
@@ -145,7 +137,6 @@ Public Class ISO_8583Tests
             String.Concat(Enumerable.Repeat("20", 14)) & "0003616263", GeneralConvert.Bytes2Hex(sData))
     End Sub
 
-    ' Job 9
     <Fact>
     Public Sub DebugMessageLabelsFieldsAndDumpsBerTlv()
         Dim sDump As String = New ISO_8583(Bytes(sText)).DebugMessage()
@@ -159,7 +150,6 @@ Public Class ISO_8583Tests
         Assert.Contains("        5A (1) 11", sDump)
     End Sub
 
-    ' Job 10
     <Fact>
     Public Sub ErrorPathsReturnFalseOrEmpty()
         Dim objMsg As New ISO_8583()
